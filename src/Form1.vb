@@ -1,0 +1,25 @@
+Imports System.IO
+Imports System.ComponentModel
+Imports System.Net
+
+
+Public Class Form1
+    Private WithEvents Downloader As New WebClient
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        If File.Exists(Application.StartupPath & "\Version.updater") Then
+            File.Delete(Application.StartupPath & "\TOOL_ALL_IN_ONE.exe")
+                Downloader.DownloadFileAsync(New Uri("https://github.com/obtelor/TOOL_ALL_IN_ONE_files/raw/master/TOOL_ALL_IN_ONE.exe"), Application.StartupPath & "\TOOL_ALL_IN_ONE.exe")
+
+        Else
+                MsgBox("Updater is a TOOL ALL IN ONE component!!!")
+                End
+        End If
+
+    End Sub
+
+    Private Sub Downloader_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs) Handles Downloader.DownloadFileCompleted
+        File.Delete(Application.StartupPath & "\Version.updater")
+        Form2.Show()
+        Me.Hide()
+    End Sub
+End Class
