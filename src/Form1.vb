@@ -8,7 +8,7 @@ Public Class Form1
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If File.Exists(Application.StartupPath & "\Version.updater") Then
             File.Delete(Application.StartupPath & "\TOOL_ALL_IN_ONE.exe")
-                Downloader.DownloadFileAsync(New Uri("https://github.com/obtelor/TOOL_ALL_IN_ONE_files/raw/master/TOOL_ALL_IN_ONE.exe"), Application.StartupPath & "\TOOL_ALL_IN_ONE.exe")
+                Downloader.DownloadFileAsync(New Uri(My.Settings.DownloadAddress), Application.StartupPath & "\TOOL_ALL_IN_ONE.exe")
 
         Else
                 MsgBox("Updater is a TOOL ALL IN ONE component!!!")

@@ -42,5 +42,30 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://github.com/obtelor/TOOL_ALL_IN_ONE_files/raw/master/TOOL_ALL_IN_ONE.exe")>  _
+        Public ReadOnly Property DownloadAddress() As String
+            Get
+                Return CType(Me("DownloadAddress"),String)
+            End Get
+        End Property
     End Class
+End Namespace
+
+Namespace My
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.Updater_TOOL_ALL_IN_ONE.My.MySettings
+            Get
+                Return Global.Updater_TOOL_ALL_IN_ONE.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
