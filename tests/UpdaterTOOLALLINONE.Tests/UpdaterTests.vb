@@ -35,9 +35,16 @@ Public Class UpdaterTests
         Dim port = FreePort()
         Dim config = Path.Combine(folder, "UpdaterTOOLALLINONE.exe.config")
         File.WriteAllText(config, Regex.Replace(File.ReadAllText(config), "<value>.*</value>", "<value>http://127.0.0.1:" & port & "/TOOL_ALL_IN_ONE.exe</value>"))
-        Dim server = Launch("python3", "-m http.server " & port & " --bind 127.0.0.1 --directory """ & Built & """", folder)
+        Dim server As Process = Nothing
         Dim updater As Process = Nothing
         Try
+            ' No server yet: the download fails, and the old tool and Version.updater stay for the next start
+            updater = Launch("mono", "UpdaterTOOLALLINONE.exe", folder)
+            Run("xdotool", "windowfocus --sync " & WaitForWindow("^UpdaterTOOLALLINONE$") & " key Return")
+            Assert.True(updater.WaitForExit(30000))
+            Assert.Equal("old", File.ReadAllText(Path.Combine(folder, "TOOL_ALL_IN_ONE.exe")))
+            Assert.True(File.Exists(Path.Combine(folder, "Version.updater")))
+            server = Launch("python3", "-m http.server " & port & " --bind 127.0.0.1 --directory """ & Built & """", folder)
             WaitUntil(Function() CanConnect(port))
             updater = Launch("mono", "UpdaterTOOLALLINONE.exe", folder)
             WaitForWindow("Updates have been installed")
@@ -49,7 +56,7 @@ Public Class UpdaterTests
             WaitUntil(Function() File.Exists(Path.Combine(folder, "TOOL_ALL_IN_ONE.started")))
         Finally
             If updater IsNot Nothing AndAlso Not updater.HasExited Then updater.Kill()
-            server.Kill()
+            If server IsNot Nothing Then server.Kill()
         End Try
     End Sub
 
